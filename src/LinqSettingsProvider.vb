@@ -1,0 +1,102 @@
+Imports System.Configuration
+Imports System.Reflection
+Imports System.Data.Linq
+Imports System.Linq.Expressions
+
+<System.Security.Permissions.PermissionSet(Security.Permissions.SecurityAction.LinkDemand, Name:="FullTrust")> _
+<System.Security.Permissions.PermissionSet(Security.Permissions.SecurityAction.InheritanceDemand, Name:="FullTrust")> _
+Public Class LinqSettingsProvider
+    Inherits SettingsProvider
+
+    Private conn As String
+
+    Public Sub New()
+
+        Dim connectionString = AppDomain.CurrentDomain.BaseDirectory & "Netrudder.mdf"
+
+        ' The doubled quotes keep a path containing spaces as one value.
+        conn = "Data Source=.\SQLEXPRESS;AttachDbFilename=""" & connectionString & """;Integrated Security=True;User Instance=True"
+
+    End Sub
+
+    Public Overloads Overrides Sub Initialize(ByVal name As String, ByVal col As System.Collections.Specialized.NameValueCollection)
+        ' The base is given the assembly name from ApplicationName, not the name passed in, so
+        ' that argument is ignored.
+        MyBase.Initialize(ApplicationName, col)
+    End Sub
+
+    Public Overloads Overrides Property ApplicationName() As String
+        Get
+            Return Assembly.GetExecutingAssembly().GetName().Name
+        End Get
+
+        Set(ByVal value As String)
+            ' do nothing
+        End Set
+    End Property
+
+    Public Overloads Overrides Function GetPropertyValues(ByVal context As SettingsContext, ByVal collection As SettingsPropertyCollection) As SettingsPropertyValueCollection
+
+        Dim col As New SettingsPropertyValueCollection()
+
+        Try
+
+            Using ctx = New NetrudderDataContext(conn)
+
+                For Each prop As SettingsProperty In collection
+
+                    Dim val As New SettingsPropertyValue(prop)
+
+                    ' More than one enabled row with this name throws, and the catch then
+                    ' returns only the properties read before it.
+                    Dim setting = ctx.Settings.SingleOrDefault(Function(s) s.Name = prop.Name And s.Enabled = True)
+
+                    If setting IsNot Nothing Then
+                        val.PropertyValue = setting.Value
+                    Else
+                    End If
+
+                    ' Assigning PropertyValue marks it dirty; clearing it keeps a plain read
+                    ' from being saved back.
+                    val.IsDirty = False
+
+                    col.Add(val)
+
+                Next
+
+            End Using
+
+        Catch ex As Exception
+            ' shouldn't let database access errors propagate up to the GUI
+        End Try
+
+        Return col
+
+    End Function
+
+    Public Overloads Overrides Sub SetPropertyValues(ByVal context As SettingsContext, ByVal collection As SettingsPropertyValueCollection)
+
+        Try
+
+            Using ctx = New NetrudderDataContext(conn)
+
+                For Each prop As SettingsPropertyValue In collection
+                    If prop.IsDirty Then
+                        ' This ignores Enabled, and a missing or duplicate name throws, so
+                        ' every change in this call is lost.
+                        ctx.Settings.Single(Function(s) s.Name = prop.Name).Value = prop.PropertyValue
+                    End If
+                Next
+
+                ctx.SubmitChanges()
+
+            End Using
+
+        Catch ex As Exception
+            ' shouldn't let database access errors propagate up to the GUI
+        End Try
+
+    End Sub
+
+
+End Class
