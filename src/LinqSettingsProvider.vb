@@ -10,12 +10,22 @@ Public Class LinqSettingsProvider
 
     Private conn As String
 
+    Private factory As DbProviderFactory = SqlClientFactory.Instance
+
     Public Sub New()
 
         Dim connectionString = AppDomain.CurrentDomain.BaseDirectory & "Netrudder.mdf"
 
         ' The doubled quotes keep a path containing spaces as one value.
         conn = "Data Source=.\SQLEXPRESS;AttachDbFilename=""" & connectionString & """;Integrated Security=True;User Instance=True"
+
+        ' A connection string named Netrudder in the application's config file takes its place, and
+        ' its providerName picks the factory that makes the connections.
+        Dim configured = ConfigurationManager.ConnectionStrings("Netrudder")
+        If configured IsNot Nothing Then
+            conn = configured.ConnectionString
+            factory = DbProviderFactories.GetFactory(configured.ProviderName)
+        End If
 
     End Sub
 
@@ -41,7 +51,7 @@ Public Class LinqSettingsProvider
 
         Try
 
-            Using ctx = New NetrudderDataContext(conn)
+            Using ctx = New NetrudderDataContext(CreateConnection())
 
                 For Each prop As SettingsProperty In collection
 
@@ -78,7 +88,7 @@ Public Class LinqSettingsProvider
 
         Try
 
-            Using ctx = New NetrudderDataContext(conn)
+            Using ctx = New NetrudderDataContext(CreateConnection())
 
                 For Each prop As SettingsPropertyValue In collection
                     If prop.IsDirty Then
@@ -98,5 +108,10 @@ Public Class LinqSettingsProvider
 
     End Sub
 
+    Private Function CreateConnection() As DbConnection
+        Dim connection = factory.CreateConnection()
+        connection.ConnectionString = conn
+        Return connection
+    End Function
 
 End Class
