@@ -57,8 +57,8 @@ Public Class LinqSettingsProvider
 
                     Dim val As New SettingsPropertyValue(prop)
 
-                    ' More than one enabled row with this name throws, and the catch then
-                    ' returns only the properties read before it.
+                    ' More than one enabled row with this name throws, and the catch passes
+                    ' that on to the caller.
                     Dim setting = ctx.Settings.SingleOrDefault(Function(s) s.Name = prop.Name And s.Enabled = True)
 
                     If setting IsNot Nothing Then
@@ -77,7 +77,8 @@ Public Class LinqSettingsProvider
             End Using
 
         Catch ex As Exception
-            ' shouldn't let database access errors propagate up to the GUI
+            ' database access errors go on to the caller, which is told the settings were not read
+            Throw
         End Try
 
         Return col
@@ -93,7 +94,7 @@ Public Class LinqSettingsProvider
                 For Each prop As SettingsPropertyValue In collection
                     If prop.IsDirty Then
                         ' This ignores Enabled, and a missing or duplicate name throws, so
-                        ' every change in this call is lost.
+                        ' no change in this call is saved and the caller is told.
                         ctx.Settings.Single(Function(s) s.Name = prop.Name).Value = prop.PropertyValue
                     End If
                 Next
@@ -103,7 +104,8 @@ Public Class LinqSettingsProvider
             End Using
 
         Catch ex As Exception
-            ' shouldn't let database access errors propagate up to the GUI
+            ' database access errors go on to the caller, which is told the changes were not saved
+            Throw
         End Try
 
     End Sub

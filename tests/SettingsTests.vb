@@ -74,12 +74,12 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
-    Public Sub SavingASettingWithNoRowChangesNoRow()
+    Public Sub SavingASettingWithNoRowFailsAndChangesNoRow()
         ChangeRow("Year", Sub(row) row.Name = "Years")
 
         Dim settings = New NetrudderSettings()
         settings.Year = 2011
-        settings.Save()
+        Assert.Throws(Of InvalidOperationException)(Sub() settings.Save())
 
         Assert.Equal(2008, CInt(RowValue("Years")))
     End Sub
