@@ -8,22 +8,22 @@ Imports System.Linq.Expressions
 Public Class LinqSettingsProvider
     Inherits SettingsProvider
 
-    Private conn As String
+    Private connectionString As String
 
     Private factory As DbProviderFactory = SqlClientFactory.Instance
 
     Public Sub New()
 
-        Dim connectionString = AppDomain.CurrentDomain.BaseDirectory & "Netrudder.mdf"
+        Dim databaseFile = AppDomain.CurrentDomain.BaseDirectory & "Netrudder.mdf"
 
         ' The doubled quotes keep a path containing spaces as one value.
-        conn = "Data Source=.\SQLEXPRESS;AttachDbFilename=""" & connectionString & """;Integrated Security=True;User Instance=True"
+        connectionString = "Data Source=.\SQLEXPRESS;AttachDbFilename=""" & databaseFile & """;Integrated Security=True;User Instance=True"
 
         ' A connection string named Netrudder in the application's config file takes its place, and
         ' its providerName picks the factory that makes the connections.
         Dim configured = ConfigurationManager.ConnectionStrings("Netrudder")
         If configured IsNot Nothing Then
-            conn = configured.ConnectionString
+            connectionString = configured.ConnectionString
             factory = DbProviderFactories.GetFactory(configured.ProviderName)
         End If
 
@@ -112,7 +112,7 @@ Public Class LinqSettingsProvider
 
     Private Function CreateConnection() As DbConnection
         Dim connection = factory.CreateConnection()
-        connection.ConnectionString = conn
+        connection.ConnectionString = connectionString
         Return connection
     End Function
 
