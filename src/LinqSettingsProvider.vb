@@ -63,7 +63,6 @@ Public Class LinqSettingsProvider
 
                     If setting IsNot Nothing Then
                         val.PropertyValue = setting.Value
-                    Else
                     End If
 
                     ' Assigning PropertyValue marks it dirty; clearing it keeps a plain read
